@@ -1,0 +1,69 @@
+Module Module1
+
+    Public ProgVersion As String = "Version 05/14/05a"
+    Public ProgName As String = "RemoveCrLf.exe"
+    Public ProgAuthor As String = "Written by: Sam Rivera"
+
+    Sub Main()
+
+        Dim InFile As String
+        Dim OldFile As String
+
+        System.Console.WriteLine(ProgName)
+        System.Console.WriteLine(ProgVersion)
+        System.Console.WriteLine(ProgAuthor)
+        System.Console.WriteLine()
+
+        Dim fr As IO.StreamReader
+        Dim fw As IO.StreamWriter
+        Dim e As Exception
+        Dim SLine As String
+        Dim c As Integer = 0
+
+        InFile = System.Environment.CommandLine().ToString()
+        InFile = InFile
+        System.Console.WriteLine(InFile)
+        ' Keeps everything after the first space in the full command line, e.g. "RemoveCrLf.exe
+        ' data.txt" gives "data.txt".
+        InFile = Right(InFile, Len(InFile) - InStr(InFile, " "))
+        System.Console.WriteLine("File Name: " & InFile)
+
+        ' Replaces the last four characters: "data.txt" becomes "data.OLD".
+        OldFile = Left(InFile, Len(InFile) - 4) & ".OLD"
+        ' Copy will not overwrite, so any earlier backup goes first.
+        System.IO.File.Delete(OldFile)
+        System.IO.File.Copy(InFile, OldFile)
+
+        Try
+            ' Opening the writer empties the original, so the backup must already exist and is
+            ' what gets read.
+            fw = New IO.StreamWriter(InFile)
+        Catch e
+            System.Console.WriteLine("Problem opening file to write to.")
+            System.Console.WriteLine("Done - Press Any Key to continue")
+            System.Console.Read()
+            Exit Sub
+        End Try
+        Try
+
+            fr = New IO.StreamReader(OldFile)
+            Do
+                SLine = fr.ReadLine()
+                fw.Write(SLine)
+                If SLine IsNot Nothing Then c = c + 1
+            Loop While SLine IsNot Nothing
+            fr.Close()
+            fw.Close()
+        Catch e
+            System.Console.WriteLine("The File could not be read.")
+            System.Console.WriteLine("Done - Press Any Key to continue")
+            System.Console.Read()
+        End Try
+
+        System.Console.WriteLine("Lines Processed: " & c.ToString())
+
+        System.Console.WriteLine()
+
+    End Sub
+
+End Module
