@@ -23,10 +23,16 @@ Module Module1
         InFile = System.Environment.CommandLine().ToString()
         InFile = InFile
         System.Console.WriteLine(InFile)
-        ' Keeps everything after the first space in the full command line, e.g. "RemoveCrLf.exe
-        ' data.txt" gives "data.txt".
-        InFile = Right(InFile, Len(InFile) - InStr(InFile, " "))
+        ' Keeps what follows the program's own path, which may be quoted and hold spaces, e.g.
+        ' "RemoveCrLf.exe data.txt" gives "data.txt"; no file argument gives "".
+        InFile = Command()
         System.Console.WriteLine("File Name: " & InFile)
+        If Not System.IO.File.Exists(InFile) Then
+            System.Console.WriteLine("The File could not be found.")
+            System.Console.WriteLine("Done - Press Any Key to continue")
+            System.Console.Read()
+            Exit Sub
+        End If
 
         ' Replaces the last four characters: "data.txt" becomes "data.OLD".
         OldFile = Left(InFile, Len(InFile) - 4) & ".OLD"

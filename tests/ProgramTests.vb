@@ -1,8 +1,13 @@
 Public Class ProgramTests
 
-    ' Runs the built program as a user would, in Folder, with standard input closed.
+    ' Runs a copy of the built program from a folder whose path holds a space, as a user would, in
+    ' Folder, with standard input closed.
     Private Function RunProgram(Folder As String, FileName As String) As String
-        Dim Info As New ProcessStartInfo("dotnet", IO.Path.Combine(AppContext.BaseDirectory, "RemoveCrLf.dll") & " " & FileName)
+        Dim App As String = IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "my app")).FullName
+        For Each Name As String In {"RemoveCrLf.dll", "RemoveCrLf.runtimeconfig.json"}
+            IO.File.Copy(IO.Path.Combine(AppContext.BaseDirectory, Name), IO.Path.Combine(App, Name), True)
+        Next
+        Dim Info As New ProcessStartInfo("dotnet", """" & IO.Path.Combine(App, "RemoveCrLf.dll") & """ " & FileName)
         Info.WorkingDirectory = Folder
         Info.RedirectStandardInput = True
         Info.RedirectStandardOutput = True
@@ -24,6 +29,8 @@ Public Class ProgramTests
         Assert.Equal("onetwothree", IO.File.ReadAllText(IO.Path.Combine(Folder, "data.txt")))
         Assert.Equal(Original, IO.File.ReadAllText(IO.Path.Combine(Folder, "data.OLD")))
         Assert.Contains("Lines Processed: 3", Output)
+        ' With no file argument the program must not take its own path for the file.
+        Assert.Contains("The File could not be found.", RunProgram(Folder, ""))
         IO.Directory.Delete(Folder, True)
     End Sub
 
