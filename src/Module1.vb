@@ -34,8 +34,8 @@ Module Module1
             Exit Sub
         End If
 
-        ' Replaces the last four characters: "data.txt" becomes "data.OLD".
-        OldFile = Left(InFile, Len(InFile) - 4) & ".OLD"
+        ' Replaces the extension: "data.txt" becomes "data.OLD", "README" becomes "README.OLD".
+        OldFile = System.IO.Path.ChangeExtension(InFile, ".OLD")
         ' Copy will not overwrite, so any earlier backup goes first.
         System.IO.File.Delete(OldFile)
         System.IO.File.Copy(InFile, OldFile)
