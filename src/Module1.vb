@@ -21,7 +21,6 @@ Module Module1
         Dim c As Integer = 0
 
         InFile = System.Environment.CommandLine().ToString()
-        InFile = InFile
         System.Console.WriteLine(InFile)
         ' Keeps what follows the program's own path, which may be quoted and hold spaces, e.g.
         ' "RemoveCrLf.exe data.txt" gives "data.txt"; no file argument gives "".
